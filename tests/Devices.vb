@@ -55,6 +55,44 @@ Public Class DeviceFixture
         Loop
         Return True
     End Function
+
+    ''' <summary>Asks IP by SNMP; False when it gives no answer within Seconds.</summary>
+    Public Shared Function Query(ByVal IP As String, ByRef m As SolveTro.AKSNMP.sModel, Optional ByVal Seconds As Double = 3) As Boolean
+        Dim SNMP As New SolveTro.AKSNMP()
+        Dim Answer As SolveTro.AKSNMP.sModel = Nothing
+        Dim Answered As Boolean
+        AddHandler SNMP.onDataArrival, Sub(Model, From)
+                                           Answer = Model
+                                           Answered = True
+                                       End Sub
+        SNMP.Ping(IP)
+        WaitFor(Function() Answered, Seconds)
+        SNMP.Close()
+        m = Answer
+        Return Answered
+    End Function
+
+    ''' <summary>
+    ''' Runs Action while closing every modal window it opens; returns the text of the last
+    ''' XTDialog message, Nothing when none came.
+    ''' </summary>
+    Public Shared Function CloseDialogs(ByVal Action As Action) As String
+        Dim Text As String = Nothing
+        Dim Closer As New System.Windows.Forms.Timer()
+        Closer.Interval = 100
+        AddHandler Closer.Tick, Sub()
+                                    For Each Dialog As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                        If Not Dialog.Modal Then Continue For
+                                        If TypeOf Dialog Is ObbeVan.XTDialog Then Text = CType(Dialog, ObbeVan.XTDialog).Message.Text
+                                        Dialog.Close()
+                                    Next
+                                End Sub
+        Closer.Start()
+        Action()
+        Closer.Stop()
+        Closer.Dispose()
+        Return Text
+    End Function
 End Class
 
 <CollectionDefinition("Devices")>

@@ -1,6 +1,18 @@
 Public Class XTDialog
 
     '
+    ' ShowMessage
+    '
+    ' shows Text in a new dialog and waits until it is closed
+    '
+    Public Shared Sub ShowMessage(ByVal Text As String)
+        Using Dialog As New XTDialog
+            Dialog.Message.Text = Text
+            Dialog.ShowDialog()
+        End Using
+    End Sub
+
+    '
     ' OK_Button Click
     '
     ' sets dialog result to OK
