@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Threading.Tasks
 Imports ObbeVan
 Imports SolveTro
 
@@ -143,6 +144,96 @@ Public Class ObbeVanTests
             Update.ChangeValue(New AKSNMP.sModel With {.IP = "127.0.0.4", .UpdateFile = ""})
             DeviceFixture.CloseDialogs(Sub() Update.ButtonFile.PerformClick())
             Assert.Equal("*.*|*.*", Update.OpenFileDialog1.Filter)
+        End Using
+    End Sub
+End Class
+
+<Collection("Devices")>
+Public Class TerminalTests
+
+    Private Shared Sub Type(ByVal Terminal As XTConnect, ByVal Text As String)
+        Dim OnKeyPress As Reflection.MethodInfo = GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        For Each c As Char In Text
+            OnKeyPress.Invoke(Terminal.TextBoxTerminal, New Object() {New KeyPressEventArgs(c)})
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub ConnectShowsWhatTheDevicePortSendsBack()
+        Using Connect As New XTConnect()
+            Connect.Show()
+            Connect.ChangeValue("127.0.0.3", "1003")
+            Assert.Equal("Dis&connect", Connect.ButtonConnect.Text)
+            Type(Connect, "hello" & vbCr)
+            Assert.True(DeviceFixture.WaitFor(Function() Connect.TextBoxTerminal.Text = "hello" & vbCrLf), Connect.TextBoxTerminal.Text)
+            Connect.ButtonConnect.PerformClick()
+            Assert.Equal("&Connect", Connect.ButtonConnect.Text)
+            Type(Connect, "more")
+            DeviceFixture.WaitFor(Function() False, 0.3)
+            Assert.Equal("hello" & vbCrLf, Connect.TextBoxTerminal.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ConnectReportsARefusedPortAndAMissingField()
+        Using Connect As New XTConnect()
+            Connect.Show()
+            Assert.Matches("127.0.0.2 1999: .*refused", DeviceFixture.CloseDialogs(Sub() Connect.ChangeValue("127.0.0.2", "1999")))
+            Assert.Equal("&Connect", Connect.ButtonConnect.Text)
+            Connect.ComboPort.Text = ""
+            Assert.Equal("Please enter Address and Port.", DeviceFixture.CloseDialogs(Sub() Connect.ButtonConnect.PerformClick()))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TelnetShowsTheGreetingWithoutNegotiationAndAnswersALine()
+        Dim m As SolveTro.AKSNMP.sModel = Nothing
+        Assert.True(DeviceFixture.Query("127.0.0.2", m))
+        Using Telnet As New XTTelnet()
+            Telnet.Show()
+            Telnet.ChangeValue(m)
+            Assert.Equal("23", Telnet.ComboPort.Text)
+            Assert.True(DeviceFixture.WaitFor(Function() Telnet.TextBoxTerminal.Text.EndsWith("> ")))
+            Assert.StartsWith("Welcome to pico-2 (NORNERIO-STACK-XXL", Telnet.TextBoxTerminal.Text)
+            Type(Telnet, "status" & vbCr)
+            Assert.True(DeviceFixture.WaitFor(Function() Telnet.TextBoxTerminal.Text.EndsWith("> status" & vbCrLf & "> ")), Telnet.TextBoxTerminal.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SerialSendsAndReceivesThroughAPseudoTerminalPair()
+        Dim Pair As Process = Process.Start("socat", "pty,raw,echo=0,link=/tmp/xtserial-a pty,raw,echo=0,link=/tmp/xtserial-b")
+        Try
+            Assert.True(DeviceFixture.WaitFor(Function() IO.File.Exists("/tmp/xtserial-a") And IO.File.Exists("/tmp/xtserial-b")))
+            Using Serial As New XTSerial(), Other As New IO.FileStream("/tmp/xtserial-b", IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.ReadWrite, 1)
+                Serial.Show()
+                Serial.ComboAddress.Text = "/tmp/xtserial-none"
+                Assert.Contains("/tmp/xtserial-none 9600: ", DeviceFixture.CloseDialogs(Sub() Serial.ButtonConnect.PerformClick()))
+                Serial.ComboAddress.Text = "/tmp/xtserial-a"
+                Serial.ButtonConnect.PerformClick()
+                Assert.Equal("&Close", Serial.ButtonConnect.Text)
+                Other.Write(New Byte() {80, 73, 78, 71}, 0, 4)
+                Other.Flush()
+                Assert.True(DeviceFixture.WaitFor(Function() Serial.TextBoxTerminal.Text = "PING"))
+                Type(Serial, "pong")
+                Dim Buffer(15) As Byte
+                Dim Reading As Task(Of Integer) = Task.Run(Function() Other.Read(Buffer, 0, 4))
+                Assert.True(DeviceFixture.WaitFor(Function() Reading.IsCompleted))
+                Assert.Equal("pong", Text.Encoding.ASCII.GetString(Buffer, 0, Reading.Result))
+            End Using
+        Finally
+            Pair.Kill()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub BrowserIsPointedAtTheDevice()
+        Using Browser As New XTBrowser()
+            Browser.Show()
+            Browser.ChangeValue(New SolveTro.AKSNMP.sModel With {.IP = "127.0.0.2"})
+            Assert.Equal("Browser - http://127.0.0.2/", Browser.Text)
+            Browser.ChangeValue(New SolveTro.AKSNMP.sModel With {.IP = "::1"})
+            Assert.Equal("Browser - http://[::1]/", Browser.Text)
         End Using
     End Sub
 End Class
