@@ -202,6 +202,8 @@ Public Class TerminalTests
 
     <Fact>
     Public Sub SerialSendsAndReceivesThroughAPseudoTerminalPair()
+        IO.File.Delete("/tmp/xtserial-a")
+        IO.File.Delete("/tmp/xtserial-b")
         Dim Pair As Process = Process.Start("socat", "pty,raw,echo=0,link=/tmp/xtserial-a pty,raw,echo=0,link=/tmp/xtserial-b")
         Try
             Assert.True(DeviceFixture.WaitFor(Function() IO.File.Exists("/tmp/xtserial-a") And IO.File.Exists("/tmp/xtserial-b")))

@@ -122,50 +122,13 @@ Partial Public Class VirtualComServer
     Private Function GetConfig() As Boolean
         Dim RegistryKey As RegistryKey
         Dim RegistryRemotePort As Integer
-        Dim SelectedName, SelectedHost, SelectedPort As String
         Dim i As Integer
-        Dim j As Integer
 
         Try
             GetConfig = False
-            SelectedName = ""
-            SelectedHost = ""
-            SelectedPort = ""
             Try
                 For i = 1 To 999                                                                    ' lesen der COMs aus der Registry
-                    COM(i) = New VC
-                    RegistryKey = Nothing
-                    RegistryKey = Registry.LocalMachine.OpenSubKey(MyRegKey & "\COM" & i)
-                    If RegistryKey IsNot Nothing Then
-                        COM(i).DisplayComPort = "COM" & i
-                        COM(i).DisplayLocalPort = Trim(RegistryKey.GetValue("LocalPort", ""))
-                        COM(i).DisplayRemoteName = Trim(RegistryKey.GetValue("RemoteName1", ""))
-                        COM(i).DisplayRemoteHost = Trim(RegistryKey.GetValue("RemoteHost1", ""))
-                        COM(i).DisplayRemotePort = Trim(RegistryKey.GetValue("RemotePort1", ""))
-
-                        SelectedName = RegistryKey.GetValue("SelectedName", "")
-                        SelectedHost = RegistryKey.GetValue("SelectedHost", "")
-                        SelectedPort = RegistryKey.GetValue("SelectedPort", "")
-                        If Not (SelectedName = "") Then
-                            For j = 1 To 99
-                                If (Trim(RegistryKey.GetValue("RemoteName" & j, "")) = SelectedName) AndAlso (Trim(RegistryKey.GetValue("RemoteHost" & j, "")) = SelectedHost) AndAlso (Trim(RegistryKey.GetValue("RemotePort" & j, "")) = SelectedPort) Then
-                                    COM(i).DisplayRemoteName = Trim(RegistryKey.GetValue("RemoteName" & j, ""))
-                                    COM(i).DisplayRemoteHost = Trim(RegistryKey.GetValue("RemoteHost" & j, ""))
-                                    COM(i).DisplayRemotePort = Trim(RegistryKey.GetValue("RemotePort" & j, ""))
-                                    Exit For
-                                End If
-                            Next
-                        End If
-
-                        COM(i).PortTimeout = Val(Trim(RegistryKey.GetValue("PortTimeout", "0"))) * TIMEOUT1SEKUNDE
-                        COM(i).CloseTimeout = Val(Trim(RegistryKey.GetValue("CloseTimeout", "0"))) * TIMEOUT1SEKUNDE
-                        COM(i).BaudrateEmulation = CInt(Val(Trim(RegistryKey.GetValue("BaudrateEmulation", "1"))))
-
-                        If Not ((COM(i).DisplayLocalPort = "") And (COM(i).DisplayRemoteHost = "") And (COM(i).DisplayRemotePort = "")) Then
-                            COM(i).ReadyToGo = True
-                        End If
-                        RegistryKey.Close()
-                    End If
+                    ReadCom(i)
                 Next
             Catch
                 MyEventLogWriteEntry("Error read Registry " & i, EventLogEntryType.Error)
