@@ -60,8 +60,8 @@ Public Class XTAdminXXL
         ' Three rounds go out at once, regardless of the Poll button. After that, Timer1 repeats
         ' the poll every 5000 ms, but only while Poll is checked.
         For i As Integer = 0 To 2
-            If SNMP_POLL.SupportIPv4() And BUTTON_IPV4.Checked Then SNMP_POLL.PingV4("255.255.255.255")
-            If SNMP_POLL.SupportIPv6() And BUTTON_IPV6.Checked Then SNMP_POLL.PingV6("FF02:0:0:0:0:0:0:1")
+            If SNMP_POLL.SupportIPv4() And BUTTON_IPV4.Checked Then SNMP_POLL.PingV4(My.Settings.PollAddressIPv4)
+            If SNMP_POLL.SupportIPv6() And BUTTON_IPV6.Checked Then SNMP_POLL.PingV6(My.Settings.PollAddressIPv6)
         Next
        
         LabelOS.Text = (AKInfo.GetOSName() + " " + AKInfo.GetOSArchitecture())
@@ -153,8 +153,8 @@ Public Class XTAdminXXL
         MyIPV4Subnet = ""
         AKNIC.Init()
         If (BUTTON_POLL.Checked = True) Then
-            If SNMP_POLL.SupportIPv4() And BUTTON_IPV4.Checked Then SNMP_POLL.PingV4("255.255.255.255")
-            If SNMP_POLL.SupportIPv6() And BUTTON_IPV6.Checked Then SNMP_POLL.PingV6("FF02:0:0:0:0:0:0:1")
+            If SNMP_POLL.SupportIPv4() And BUTTON_IPV4.Checked Then SNMP_POLL.PingV4(My.Settings.PollAddressIPv4)
+            If SNMP_POLL.SupportIPv6() And BUTTON_IPV6.Checked Then SNMP_POLL.PingV6(My.Settings.PollAddressIPv6)
         End If
       
 
@@ -598,8 +598,8 @@ Public Class XTAdminXXL
 
     Private Sub Timer1_Tick(sender As System.Object, e As System.EventArgs) Handles Timer1.Tick
         If BUTTON_POLL.Checked Then
-            If SNMP_POLL.SupportIPv4() And BUTTON_IPV4.Checked Then SNMP_POLL.PingV4("255.255.255.255")
-            If SNMP_POLL.SupportIPv6() And BUTTON_IPV6.Checked Then SNMP_POLL.PingV6("FF02:0:0:0:0:0:0:1")
+            If SNMP_POLL.SupportIPv4() And BUTTON_IPV4.Checked Then SNMP_POLL.PingV4(My.Settings.PollAddressIPv4)
+            If SNMP_POLL.SupportIPv6() And BUTTON_IPV6.Checked Then SNMP_POLL.PingV6(My.Settings.PollAddressIPv6)
         End If
     End Sub
 

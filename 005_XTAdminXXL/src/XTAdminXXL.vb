@@ -74,13 +74,13 @@ Public Class XTAdminXXL
         For i As Integer = 0 To 2
 
             If SNMP_POLL.SupportIPv4 And BUTTON_IPV4.Checked = True Then
-                ' Limited IPv4 broadcast to the local segment.
-                SNMP_POLL.PingV4("255.255.255.255")
+                ' The IPv4 poll address: the limited broadcast on a real network.
+                SNMP_POLL.PingV4(My.Settings.PollAddressIPv4)
             End If
 
             If SNMP_POLL.SupportIPv6 And BUTTON_IPV6.Checked = True Then
-                ' All-nodes link-local IPv6 multicast address.
-                SNMP_POLL.PingV6("FF02:0:0:0:0:0:0:1")
+                ' The IPv6 poll address: the all-nodes multicast on a real network.
+                SNMP_POLL.PingV6(My.Settings.PollAddressIPv6)
             End If
 
         Next
@@ -172,10 +172,10 @@ Public Class XTAdminXXL
 
         If BUTTON_POLL.Checked Then
             If SNMP_POLL.SupportIPv4 And BUTTON_IPV4.Checked = True Then
-                SNMP_POLL.PingV4("255.255.255.255")
+                SNMP_POLL.PingV4(My.Settings.PollAddressIPv4)
             End If
             If SNMP_POLL.SupportIPv6 And BUTTON_IPV6.Checked = True Then
-                SNMP_POLL.PingV6("FF02:0:0:0:0:0:0:1")
+                SNMP_POLL.PingV6(My.Settings.PollAddressIPv6)
             End If
         End If
 
@@ -655,10 +655,10 @@ Public Class XTAdminXXL
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         If BUTTON_POLL.Checked Then
             If SNMP_POLL.SupportIPv4 And BUTTON_IPV4.Checked = True Then
-                SNMP_POLL.PingV4("255.255.255.255")
+                SNMP_POLL.PingV4(My.Settings.PollAddressIPv4)
             End If
             If SNMP_POLL.SupportIPv6 And BUTTON_IPV6.Checked = True Then
-                SNMP_POLL.PingV6("FF02:0:0:0:0:0:0:1")
+                SNMP_POLL.PingV6(My.Settings.PollAddressIPv6)
             End If
         End If
     End Sub
