@@ -200,6 +200,22 @@ Public Class TerminalTests
         End Using
     End Sub
 
+    Private Class TelnetText
+        Inherits XTTelnet
+
+        Public Function Shown(ByVal ParamArray Data() As Byte) As String
+            Return Received(Data, Data.Length)
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub TelnetShowsAnEscaped255AndHidesSubnegotiations()
+        Using Telnet As New TelnetText()
+            Assert.Equal("A" & ChrW(255) & "B", Telnet.Shown(65, 255, 255, 66, 255, 250, 24))
+            Assert.Equal("CD", Telnet.Shown(1, 255, 240, 67, 255, 252, 1, 68))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub SerialSendsAndReceivesThroughAPseudoTerminalPair()
         IO.File.Delete("/tmp/xtserial-a")

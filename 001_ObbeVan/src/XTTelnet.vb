@@ -30,13 +30,18 @@ Public Class XTTelnet
                 Case 0
                     If b = IAC Then State = 1 Else Text.Append(ChrW(b))
                 Case 1
-                    State = 0
-                    If b = IAC Then Text.Append(ChrW(b))
-                    If b >= WILL Then
-                        Command = b
-                        State = 2
-                    End If
-                    If b = SB Then State = 3
+                    Select Case b
+                        Case IAC
+                            Text.Append(ChrW(b))
+                            State = 0
+                        Case WILL, WONT, DO_, DONT
+                            Command = b
+                            State = 2
+                        Case SB
+                            State = 3
+                        Case Else
+                            State = 0
+                    End Select
                 Case 2
                     If Command = WILL Then Send(New Byte() {IAC, DONT, b})
                     If Command = DO_ Then Send(New Byte() {IAC, WONT, b})

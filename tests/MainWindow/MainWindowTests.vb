@@ -59,6 +59,7 @@ Public Class MainWindowTests
             Dim Pico As TreeNode = Main.TreeView1.Nodes("XT-PICO-XXL").Nodes("Lab").Nodes("127.0.0.2")
             Assert.Equal({"1002", "1003"}, Pico.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
             Assert.Equal("IP", Pico.Tag)
+            Assert.StartsWith("More options", Pico.ToolTipText)
             Assert.Null(Node(Main, "::1"))
 
             Main.BUTTON_REFRESH.PerformClick()
@@ -81,6 +82,22 @@ Public Class MainWindowTests
             Main.BUTTON_EXIT.PerformClick()
             Assert.True(Main.IsDisposed)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub GermanUserInterfaceGetsGermanHints()
+        Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentUICulture
+        Threading.Thread.CurrentThread.CurrentUICulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Using Main As New MainWindow()
+                Main.Show()
+                Assert.True(AllDevicesListed(Main))
+                Assert.StartsWith("Weitere Optionen anzeigen", Node(Main, "127.0.0.2").ToolTipText)
+                Assert.StartsWith("Diesen Port", Node(Main, "127.0.0.2").Nodes(0).ToolTipText)
+            End Using
+        Finally
+            Threading.Thread.CurrentThread.CurrentUICulture = Culture
+        End Try
     End Sub
 
     <Fact>
