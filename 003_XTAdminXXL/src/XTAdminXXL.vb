@@ -475,6 +475,7 @@ Public Class XTAdminXXL
                     tn_model.Nodes.Add("Port" + CStr(Count), m.NPorts(Count - 1), "COM")
                     tn_model.Nodes(Count - 1).Tag = "PORT"
                     tn_model.Nodes(Count - 1).ToolTipText = MyHint
+                    tn_model.Nodes(Count - 1).ContextMenuStrip = ContextMenuStrip2
 
                 Next
 

@@ -519,6 +519,7 @@ Public Class XTAdminXXL
                     prt.Nodes.Add("Port" & n, m.NPorts(n - 1), "COM")
                     prt.Nodes(n - 1).Tag = "PORT"
                     prt.Nodes(n - 1).ToolTipText = exp
+                    prt.Nodes(n - 1).ContextMenuStrip = Me.ContextMenuStrip2
                 Next
                 prt.Nodes.CopyTo(td, 0)
             End If

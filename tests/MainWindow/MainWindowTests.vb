@@ -60,6 +60,8 @@ Public Class MainWindowTests
             Assert.Equal({"1002", "1003"}, Pico.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text))
             Assert.Equal("IP", Pico.Tag)
             Assert.StartsWith("More options", Pico.ToolTipText)
+            Assert.Same(Main.ContextMenuStrip1, Pico.ContextMenuStrip)
+            Assert.Same(Main.ContextMenuStrip2, Pico.Nodes(0).ContextMenuStrip)
             Assert.Null(Node(Main, "::1"))
 
             Main.BUTTON_REFRESH.PerformClick()
