@@ -122,15 +122,11 @@ Public Class XTUpdate
         Dim Data() As Byte = File.ReadAllBytes(FileName)
         Dim Server As New IPEndPoint(IPAddress.Parse(IP), TFTP_PORT)
         Dim Blocks As Integer = Data.Length \ TFTP_BLOCK + 1
-        Dim Name() As Byte = System.Text.Encoding.ASCII.GetBytes(Path.GetFileName(FileName))
 
         Using UDP As New UdpClient(Server.AddressFamily)
             UDP.Client.ReceiveTimeout = TFTP_TIMEOUT
             ' Write request: opcode 2, file name, 0, mode, 0; the device acknowledges it as block 0.
-            Dim Packet As New MemoryStream()
-            Packet.Write(New Byte() {0, 2}, 0, 2)
-            Packet.Write(Name, 0, Name.Length)
-            Packet.Write(New Byte() {0, 111, 99, 116, 101, 116, 0}, 0, 7)
+            Dim Packet As New MemoryStream(System.Text.Encoding.ASCII.GetBytes(ChrW(0) & ChrW(2) & Path.GetFileName(FileName) & ChrW(0) & "octet" & ChrW(0)))
             For Block As Integer = 0 To Blocks
                 If Block > 0 Then
                     ' Data: opcode 3, block number, up to 512 bytes; a shorter block ends the file.

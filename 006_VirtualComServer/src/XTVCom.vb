@@ -12,6 +12,7 @@ Public Class XTVCom
 
     Public Event onFromClosed()
 
+    Private Const NO_SERVER As String = "VirtualComServer does not answer: "
     Private Server As RemoteServerClass
 
     Private Sub XTVCom_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -42,7 +43,7 @@ Public Class XTVCom
                 Item.SubItems.Add(If(Display("Connected"), "Connected", If(Display("State") = StateOnStart, "Running", "Stopped")))
             Next
         Catch ex As Exception
-            XTDialog.ShowMessage("VirtualComServer does not answer: " & ex.Message)
+            XTDialog.ShowMessage(NO_SERVER & ex.Message)
         End Try
     End Sub
 
@@ -54,7 +55,7 @@ Public Class XTVCom
         Try
             Used = Server.GetAllComs().Split(","c)
         Catch ex As Exception
-            XTDialog.ShowMessage("VirtualComServer does not answer: " & ex.Message)
+            XTDialog.ShowMessage(NO_SERVER & ex.Message)
             Exit Sub
         End Try
         Dim Index As Integer = COM_START
@@ -90,7 +91,7 @@ Public Class XTVCom
             If Result <> "" Then XTDialog.ShowMessage(Result)
             Server.ResetCom(Index)
         Catch ex As Exception
-            XTDialog.ShowMessage("VirtualComServer does not answer: " & ex.Message)
+            XTDialog.ShowMessage(NO_SERVER & ex.Message)
             Exit Sub
         End Try
         ShowPorts()
@@ -104,7 +105,7 @@ Public Class XTVCom
             If Result <> "" Then XTDialog.ShowMessage(Result)
             Server.ResetCom(Index)
         Catch ex As Exception
-            XTDialog.ShowMessage("VirtualComServer does not answer: " & ex.Message)
+            XTDialog.ShowMessage(NO_SERVER & ex.Message)
             Exit Sub
         End Try
         ShowPorts()
