@@ -70,8 +70,9 @@ Public Class MainWindowTests
 
             Main.BUTTON_IPV6.PerformClick()
             Main.BUTTON_REFRESH.PerformClick()
-            Assert.True(DeviceFixture.WaitFor(Function() Node(Main, "::1") IsNot Nothing))
+            Assert.True(DeviceFixture.WaitFor(Function() Node(Main, "::1") IsNot Nothing) And AllDevicesListed(Main))
             Assert.Equal("COMPOINT-XXL", Node(Main, "::1").Parent.Parent.Text)
+            DeviceFixture.WaitFor(Function() False, 1)
 
             Main.BUTTON_POLL.PerformClick()
             Main.BUTTON_REFRESH.PerformClick()
