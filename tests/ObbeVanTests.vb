@@ -203,7 +203,7 @@ Public Class TerminalTests
     Private Class TelnetText
         Inherits XTTelnet
 
-        Public Function Shown(ByVal ParamArray Data() As Byte) As String
+        Public Function ShownText(ByVal ParamArray Data() As Byte) As String
             Return Received(Data, Data.Length)
         End Function
     End Class
@@ -211,8 +211,9 @@ Public Class TerminalTests
     <Fact>
     Public Sub TelnetShowsAnEscaped255AndHidesSubnegotiations()
         Using Telnet As New TelnetText()
-            Assert.Equal("A" & ChrW(255) & "B", Telnet.Shown(65, 255, 255, 66, 255, 250, 24))
-            Assert.Equal("CD", Telnet.Shown(1, 255, 240, 67, 255, 252, 1, 68))
+            Assert.Equal("A" & ChrW(255) & "B", Telnet.ShownText(65, 255, 255, 66, 255, 250, 24))
+            Assert.Equal("CD", Telnet.ShownText(1, 255, 240, 67, 255, 252, 1, 68))
+            Assert.Null(DeviceFixture.CloseDialogs(Sub() Telnet.ShownText(255, 251, 1)))
         End Using
     End Sub
 
@@ -235,7 +236,14 @@ Public Class TerminalTests
                 Assert.True(DeviceFixture.WaitFor(Function() Serial.TextBoxTerminal.Text = "PING"))
                 Type(Serial, "pong")
                 Dim Buffer(15) As Byte
-                Dim Reading As Task(Of Integer) = Task.Run(Function() Other.Read(Buffer, 0, 4))
+                Dim Reading As Task(Of Integer) = Task.Run(Function()
+                                                               ' Each typed key goes out on its own.
+                                                               Dim Count As Integer = 0
+                                                               Do While Count < 4
+                                                                   Count += Other.Read(Buffer, Count, 4 - Count)
+                                                               Loop
+                                                               Return Count
+                                                           End Function)
                 Assert.True(DeviceFixture.WaitFor(Function() Reading.IsCompleted))
                 Assert.Equal("pong", Text.Encoding.ASCII.GetString(Buffer, 0, Reading.Result))
             End Using

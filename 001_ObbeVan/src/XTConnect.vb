@@ -66,13 +66,13 @@ Public Class XTConnect
 
     Private Sub ReadLoop(ByVal State As Object)
         Dim Opened As Stream = State
-        Dim Buffer(4095) As Byte
-        Dim Count As Integer
         Try
             Do
-                Count = Opened.Read(Buffer, 0, Buffer.Length)
+                Dim Buffer(4095) As Byte
+                Dim Count As Integer = Opened.Read(Buffer, 0, Buffer.Length)
                 If Count <= 0 Then Exit Do
-                BeginInvoke(New Action(Of String)(AddressOf TextBoxTerminal.AppendText), Received(Buffer, Count))
+                ' Received may answer through Send, so it runs on the window's thread too.
+                BeginInvoke(New Action(Sub() TextBoxTerminal.AppendText(Received(Buffer, Count))))
             Loop
             ' The other side has closed the connection.
             BeginInvoke(New Action(Of Stream)(AddressOf Ended), Opened)
@@ -90,11 +90,10 @@ Public Class XTConnect
     End Function
 
     Protected Sub Send(ByVal Data() As Byte)
+        If Link Is Nothing Then Exit Sub
         Try
-            SyncLock Me
-                Link.Write(Data, 0, Data.Length)
-                Link.Flush()
-            End SyncLock
+            Link.Write(Data, 0, Data.Length)
+            Link.Flush()
         Catch ex As Exception
             XTDialog.ShowMessage(ex.Message)
         End Try
@@ -102,7 +101,6 @@ Public Class XTConnect
 
     Private Sub TextBoxTerminal_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles TextBoxTerminal.KeyPress
         e.Handled = True
-        If Link Is Nothing Then Exit Sub
         If e.KeyChar = vbCr Then
             Send(New Byte() {13, 10})
         Else
