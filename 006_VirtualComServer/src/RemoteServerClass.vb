@@ -22,15 +22,16 @@ Public Class RemoteServerClass
     End Function
     ' Registry com functions
     Function SetRegistyCom(ByVal index As Integer, ByVal htCom As Hashtable, ByVal htRemote As Hashtable) As String
-        Return SetCom(index, htCom, htRemote, False)
+        Return SetComValues(index, htCom, htRemote, False)
     End Function
     Function SetRegistyCom2(ByVal index As Integer, ByVal htCom As Hashtable, ByVal htRemote As Hashtable) As String
-        Return SetCom(index, htCom, htRemote, True)
+        Return SetComValues(index, htCom, htRemote, True)
     End Function
     Function DelRegistyCom(ByVal index As Integer) As String
-        If Registry.LocalMachine.OpenSubKey(MyRegKey & "\COM" & index) Is Nothing Then Return "COM" & index & " is not configured"
         Try
             Registry.LocalMachine.DeleteSubKeyTree(MyRegKey & "\COM" & index)
+        Catch ex As ArgumentException
+            Return "COM" & index & " is not configured"
         Catch ex As Exception
             Return ex.Message
         End Try
@@ -41,10 +42,10 @@ Public Class RemoteServerClass
     ''' settings come back through htCom and htRemote.
     ''' </summary>
     Function GetRegistyCom(ByVal index As Integer, ByRef htCom As Hashtable, ByRef htRemote As Hashtable) As String
-        Return GetCom(index, htCom, htRemote, False)
+        Return GetComValues(index, htCom, htRemote, False)
     End Function
     Function GetRegistyCom2(ByVal index As Integer, ByRef htCom As Hashtable, ByRef htRemote As Hashtable) As String
-        Return GetCom(index, htCom, htRemote, True)
+        Return GetComValues(index, htCom, htRemote, True)
     End Function
     ' Running com functions
     Sub ResetCom(ByVal index As Integer)
@@ -95,7 +96,7 @@ Public Class RemoteServerClass
 
     ' The port's own values in htCom, its remotes (RemoteName<j>, RemoteHost<j>, RemotePort<j> and,
     ' with Options, RemoteOption<j>) in htRemote, as the values of its registry key.
-    Private Function SetCom(ByVal index As Integer, ByVal htCom As Hashtable, ByVal htRemote As Hashtable, ByVal Options As Boolean) As String
+    Private Function SetComValues(ByVal index As Integer, ByVal htCom As Hashtable, ByVal htRemote As Hashtable, ByVal Options As Boolean) As String
         If index < COM_START Or index > COM_MAX Then Return "COM" & index & " is not a valid port"
         Try
             Registry.LocalMachine.DeleteSubKeyTree(MyRegKey & "\COM" & index, False)
@@ -113,7 +114,7 @@ Public Class RemoteServerClass
         Return ""
     End Function
 
-    Private Function GetCom(ByVal index As Integer, ByRef htCom As Hashtable, ByRef htRemote As Hashtable, ByVal Options As Boolean) As String
+    Private Function GetComValues(ByVal index As Integer, ByRef htCom As Hashtable, ByRef htRemote As Hashtable, ByVal Options As Boolean) As String
         Dim Key As RegistryKey = Registry.LocalMachine.OpenSubKey(MyRegKey & "\COM" & index)
         If Key Is Nothing Then Return "COM" & index & " is not configured"
         htCom = New Hashtable
