@@ -151,10 +151,18 @@ End Class
 <Collection("Devices")>
 Public Class TerminalTests
 
+    ''' <summary>
+    ''' Types Text into the terminal the way the window gets keys: the key-down message goes through
+    ''' PreProcessMessage, where the form may take it, and only then the box gets it and its character.
+    ''' </summary>
     Private Shared Sub Type(ByVal Terminal As XTConnect, ByVal Text As String)
-        Dim OnKeyPress As Reflection.MethodInfo = GetType(Control).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim Box As TextBox = Terminal.TextBoxTerminal
+        Dim WndProc As Reflection.MethodInfo = GetType(TextBox).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         For Each c As Char In Text
-            OnKeyPress.Invoke(Terminal.TextBoxTerminal, New Object() {New KeyPressEventArgs(c)})
+            Dim KeyDown As Message = Message.Create(Box.Handle, &H100, New IntPtr(AscW(Char.ToUpper(c))), IntPtr.Zero)
+            If Box.PreProcessMessage(KeyDown) Then Continue For
+            WndProc.Invoke(Box, New Object() {KeyDown})
+            WndProc.Invoke(Box, New Object() {Message.Create(Box.Handle, &H102, New IntPtr(AscW(c)), IntPtr.Zero)})
         Next
     End Sub
 

@@ -75,6 +75,7 @@ Partial Class XTConnect
         Me.TextBoxTerminal.Font = New System.Drawing.Font("Courier New", 9.0!)
         Me.TextBoxTerminal.ForeColor = System.Drawing.Color.White
         Me.TextBoxTerminal.Multiline = True
+        Me.TextBoxTerminal.AcceptsReturn = True
         Me.TextBoxTerminal.ReadOnly = True
         Me.TextBoxTerminal.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
         Me.TextBoxTerminal.TabIndex = 3
