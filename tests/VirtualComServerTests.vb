@@ -91,6 +91,7 @@ Public Class VirtualComServerTests
         Assert.Equal("COM78 is not configured", Proxy.GetRegistyCom(78, GotCom, GotRemote))
         Assert.Equal("COM0 is not a valid port", Proxy.SetRegistyCom(0, htCom, htRemote))
         Assert.Equal("", Proxy.GetAllComs())
+        Assert.Throws(Of Net.Sockets.SocketException)(Sub() Call New Net.Sockets.TcpClient("127.0.0.2", RemotingPort).Close())
     End Sub
 
     <Fact>

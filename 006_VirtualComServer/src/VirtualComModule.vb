@@ -70,7 +70,8 @@ Module VirtualComModule
     Public Function InitializeRemoteServer(ByVal ServerPort As Integer) As Boolean
         Dim Channel As Tcp.TcpChannel
         Try
-            Channel = New System.Runtime.Remoting.Channels.Tcp.TcpChannel(ServerPort)
+            ' Only this computer's programs may call the server: it changes the port settings.
+            Channel = New System.Runtime.Remoting.Channels.Tcp.TcpChannel(New Hashtable From {{"port", ServerPort}, {"rejectRemoteRequests", True}}, Nothing, Nothing)
             ChannelServices.RegisterChannel(Channel, False)
             RemotingConfiguration.ApplicationName = "VirtualComServer"
             RemotingConfiguration.RegisterWellKnownServiceType(GetType(RemoteServerClass), "VirtualComServer", System.Runtime.Remoting.WellKnownObjectMode.SingleCall)

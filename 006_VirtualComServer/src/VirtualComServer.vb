@@ -174,7 +174,7 @@ ErrorHandler:
         Try
             Dim RegistryVersion As String
             Dim RegistryKey As RegistryKey = Nothing
-            Dim Time1 As Double
+            Dim Time1 As Stopwatch
 
             RegistryKey = Registry.LocalMachine.CreateSubKey(MyRegKey & "\Settings")
             If RegistryKey IsNot Nothing Then
@@ -184,8 +184,8 @@ ErrorHandler:
                         Shell(Application.StartupPath & "\" & "vspdxp_install.exe", AppWinStyle.Hide, False, -1)
                         MyEventLogWriteEntry(Application.StartupPath & "\" & "vspdxp_install.exe", EventLogEntryType.Information)
                         RegistryKey.SetValue("Version", Application.ProductVersion)
-                        Time1 = DateAndTime.Timer
-                        Do Until DateAndTime.Timer >= (Time1 + 2) ' Two-second delay.
+                        Time1 = Stopwatch.StartNew()
+                        Do Until Time1.Elapsed.TotalSeconds >= 2 ' Two-second delay.
                             Application.DoEvents() ' Yield to other processes.
                         Loop
                         MyEventLogWriteEntry("Driver installed", EventLogEntryType.Information)
