@@ -17,10 +17,10 @@ Public Class ObbeVanTests
             Assert.Equal("127.0.0.254", Scan.TextBoxEnd.Text)
             Scan.TextBoxEnd.Text = "127.0.0.20"
             Scan.ButtonScan.PerformClick()
-            DeviceFixture.WaitFor(Function() Found.Count = 6, 3)
+            DeviceFixture.WaitFor(Function() Found.Count = 7, 3)
             Assert.Equal({"127.0.0.2 XT-PICO-XXL", "127.0.0.3 NORNERIO-CUSTOMER-XXR", "127.0.0.4 NORNERIO-COMPOINT-II-AS",
-                          "127.0.0.5 PRINTER", "127.0.0.6 UNKNOWN", "127.0.0.7 XT-NANO-XXL"}, Found.OrderBy(Function(f) f))
-            Assert.Equal("20 addresses scanned, 6 answered", Scan.LabelResult.Text)
+                          "127.0.0.5 PRINTER", "127.0.0.6 UNKNOWN", "127.0.0.7 XT-NANO-XXL", "127.0.0.8 XT-PICO-XXL"}, Found.OrderBy(Function(f) f))
+            Assert.Equal("20 addresses scanned, 7 answered", Scan.LabelResult.Text)
         End Using
     End Sub
 

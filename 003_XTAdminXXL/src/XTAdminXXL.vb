@@ -204,11 +204,11 @@ Public Class XTAdminXXL
     ''' added.
     ''' </summary>
     Private Sub AddTreeView(ByVal MyControl As Control, tn As TreeNode)
-        ' Each lookup matches by Name across the whole tree, not just under the matching parent.
-        ' An existing node with the same key at any depth counts as present.
-        Dim tns_l1 As TreeNode() = TreeView1.Nodes.Find(tn.Nodes(0).Text, True)
-        Dim tns_l2 As TreeNode() = TreeView1.Nodes.Find(tn.Nodes(0).Nodes(0).Text, True)
-        Dim tns_l3 As TreeNode() = TreeView1.Nodes.Find(tn.Nodes(0).Nodes(0).Nodes(0).Text, True)
+        ' Each lookup matches by Name among the children of the node found one level up, so a host
+        ' of the same name under another model does not count as present.
+        Dim tns_l1 As TreeNode() = TreeView1.Nodes.Find(tn.Nodes(0).Text, False)
+        Dim tns_l2 As TreeNode() = If(tns_l1.Length = 0, tns_l1, tns_l1(0).Nodes.Find(tn.Nodes(0).Nodes(0).Text, False))
+        Dim tns_l3 As TreeNode() = If(tns_l2.Length = 0, tns_l2, tns_l2(0).Nodes.Find(tn.Nodes(0).Nodes(0).Nodes(0).Text, False))
 
 
         Try
@@ -571,6 +571,7 @@ Public Class XTAdminXXL
 
             If (Not ProductTable.Contains(IP)) Then
 
+                m.Reachable = True
                 ProductTable.Add(IP, m)
 
                 SNMP_CREATE_VIEW_ENTRY(m, IP, OrgIP)
@@ -961,6 +962,7 @@ Public Class XTAdminXXL
                 BUTTON_VCOM.Image = ImageList24.Images("VCOM")
                 BUTTON_VCOM.Visible = True
             End If
+            MyVCOMService.Dispose()
         Catch xx As Exception
 
         End Try

@@ -225,14 +225,14 @@ Public Class XTAdminXXL
     ''' tn is only a holder. Its first child chain has three levels (host/adapter/address label, or
     ''' model/host/IP). Only the highest level missing from the tree is added, together with
     ''' everything below it. If all three levels already exist, nothing is added, so later data for
-    ''' the same address label is dropped. Find searches the whole tree by node Name using the
-    ''' holder nodes' Text, so it relies on Name and Text being equal.
+    ''' the same address label is dropped. Find searches the children of the node found one level
+    ''' up by node Name using the holder nodes' Text, so it relies on Name and Text being equal.
     ''' </summary>
     Private Sub AddTreeView(ByVal MyControl As Control, ByVal tn As TreeNode)
 
-        Dim findTN1 As TreeNode() = Me.TreeView1.Nodes.Find(tn.Nodes(0).Text, True)
-        Dim findTN2 As TreeNode() = Me.TreeView1.Nodes.Find(tn.Nodes(0).Nodes(0).Text, True)
-        Dim findTN3 As TreeNode() = Me.TreeView1.Nodes.Find(tn.Nodes(0).Nodes(0).Nodes(0).Text, True)
+        Dim findTN1 As TreeNode() = Me.TreeView1.Nodes.Find(tn.Nodes(0).Text, False)
+        Dim findTN2 As TreeNode() = If(findTN1.Length = 0, findTN1, findTN1(0).Nodes.Find(tn.Nodes(0).Nodes(0).Text, False))
+        Dim findTN3 As TreeNode() = If(findTN2.Length = 0, findTN2, findTN2(0).Nodes.Find(tn.Nodes(0).Nodes(0).Nodes(0).Text, False))
 
         Try
 
@@ -610,8 +610,8 @@ Public Class XTAdminXXL
     End Sub
 
     ''' <summary>
-    ''' Handles the unicast answers. For an unknown IP it creates the view entry and ports. For a
-    ''' known IP it replaces the table entry with one marked Reachable, which XTUpdate requires.
+    ''' Handles the unicast answers, each marked Reachable, which XTUpdate requires. For an unknown IP
+    ''' it creates the view entry and ports. For a known IP it replaces the table entry.
     ''' Ports are added only if the IP node has none yet.
     ''' </summary>
     Private Sub SNMP_DIRECT_DataArrival(ByVal m As AKSNMP.sModel, ByVal IP As String) Handles SNMP_DIRECT.onDataArrival
@@ -631,6 +631,7 @@ Public Class XTAdminXXL
 
             If Not ProductTable.Contains(IP) Then
 
+                m.Reachable = True
                 ProductTable.Add(IP, m)
                 SNMP_CREATE_VIEW_ENTRY(m, IP, myIP)
                 SNMP_CREATE_NODE_ENTRY(m, IP)
@@ -1015,6 +1016,7 @@ Public Class XTAdminXXL
                 Me.BUTTON_VCOM.Image = Me.ImageList24.Images("VCOM")
                 Me.BUTTON_VCOM.Visible = True
             End If
+            TestService.Dispose()
         Catch ex As Exception
         End Try
 

@@ -9,7 +9,7 @@ Imports MainWindow = XTAdminXXL.XTAdminXXL
 <Collection("Devices")>
 Public Class MainWindowTests
 
-    Private Shared ReadOnly Devices As String() = {"127.0.0.2", "127.0.0.3", "127.0.0.4", "127.0.0.5", "127.0.0.6", "127.0.0.7"}
+    Private Shared ReadOnly Devices As String() = {"127.0.0.2", "127.0.0.3", "127.0.0.4", "127.0.0.5", "127.0.0.6", "127.0.0.7", "127.0.0.8"}
 
     Private Shared Function Node(ByVal Main As MainWindow, ByVal Key As String) As TreeNode
         Return Main.TreeView1.Nodes.Find(Key, True).FirstOrDefault()
@@ -63,6 +63,7 @@ Public Class MainWindowTests
             Assert.Same(Main.ContextMenuStrip1, Pico.ContextMenuStrip)
             Assert.Same(Main.ContextMenuStrip2, Pico.Nodes(0).ContextMenuStrip)
             Assert.Null(Node(Main, "::1"))
+            Assert.Same(Node(Main, "127.0.0.8"), Main.TreeView1.Nodes("XT-PICO-XXL").Nodes("Office").Nodes("127.0.0.8"))
 
             Main.BUTTON_REFRESH.PerformClick()
             Assert.Null(Node(Main, "127.0.0.2"))
