@@ -98,9 +98,9 @@ Public Class AKNIC
       For t As Integer = 0 To Adapter(a).IP.Length - 1
        If Adapter(a).IP(t) = s2 Then
         Nic.MAC = Adapter(a).MAC
-        ' Takes the subnet mask at the same index as the matching address, so the two lists must
-        ' stay in step.
-        Nic.SN = Adapter(a).SN(t)
+        ' Takes the subnet mask at the same index as the matching address; none when the list is
+        ' missing or shorter.
+        Nic.SN = If(Adapter(a).SN IsNot Nothing AndAlso t < Adapter(a).SN.Length, Adapter(a).SN(t), "")
         Nic.Desc = Adapter(a).Desc
         ' Fires once for every adapter entry that lists this address, and never when none does.
         ' Nic is passed by value, so each handler gets a copy.

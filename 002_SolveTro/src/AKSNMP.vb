@@ -68,7 +68,7 @@ Public Class AKSNMP
                 End If
             End If
         Catch ex As Exception
-
+            RaiseEvent onError(ex.Message)
         End Try
     End Sub
 
@@ -84,7 +84,7 @@ Public Class AKSNMP
                 End If
             End If
         Catch ex As Exception
-
+            RaiseEvent onError(ex.Message)
         End Try
     End Sub
 
