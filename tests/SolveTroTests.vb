@@ -67,7 +67,7 @@ Public Class SolveTroTests
     <Fact>
     Public Sub BroadcastReachesEveryDevice()
         SNMP.PingV4("127.255.255.255")
-        Dim All As String() = {"127.0.0.2", "127.0.0.3", "127.0.0.4", "127.0.0.5", "127.0.0.6", "127.0.0.7"}
+        Dim All As String() = {"127.0.0.2", "127.0.0.3", "127.0.0.4", "127.0.0.5", "127.0.0.6", "127.0.0.7", "127.0.0.8"}
         Assert.True(DeviceFixture.WaitFor(Function() All.All(Function(IP) Replies.ContainsKey(IP))), String.Join(" ", Replies.Keys))
     End Sub
 
