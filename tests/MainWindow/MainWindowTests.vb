@@ -4,7 +4,7 @@ Imports ObbeVan
 Imports MainWindow = XTAdminXXL.XTAdminXXL
 
 ''' <summary>
-''' The main window of the program this assembly is built for (003 or 005; 003 shows the logo).
+''' The main window of the program this assembly is built for (XTAdminXXL/Black or XTAdminXXL/White; Black shows the logo).
 ''' </summary>
 <Collection("Devices")>
 Public Class MainWindowTests
