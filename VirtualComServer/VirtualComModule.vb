@@ -16,8 +16,8 @@ Module VirtualComModule
     Public Const COM_START As Integer = 1
     Public Const COM_MAX As Integer = 999
 
-    Public COM(999) As VC
-    Public ThreadComState(999) As Integer
+    Public COM(COM_MAX) As VC
+    Public ThreadComState(COM_MAX) As Integer
     Public ResetVirtualCom As Boolean = False
 
     Public Const MyApplication As String = "NORNERIO-VirtualCom"

@@ -33,7 +33,7 @@ Partial Public Class VirtualComServer
 
         While Stop1
             Stop1 = False
-            For i = 1 To 999
+            For i = COM_START To COM_MAX
                 If ThreadComState(i) = StateOnStart Then                        ' COM ist gestartet, stop einleiten
                     ThreadComState(i) = StateOnExit
                     Stop1 = True
@@ -66,7 +66,7 @@ Partial Public Class VirtualComServer
         Dim Index As Integer
 
         If ServiceState = StateOnStart Then
-            For Index = 1 To 999
+            For Index = COM_START To COM_MAX
                 If (ThreadComState(Index) <> StateOnStart) And (COM(Index).ReadyToGo) Then
                     ThreadComState(Index) = StateOnStart
                     Dim VirtualCom As New VirtualCom
@@ -80,7 +80,7 @@ Partial Public Class VirtualComServer
                 End If
             Next
         ElseIf ServiceState = StateOnStop Then
-            For Index = 1 To 999
+            For Index = COM_START To COM_MAX
                 If ThreadComState(Index) = StateOnStart Then
                     ThreadComState(Index) = StateOnExit
                 End If
@@ -127,7 +127,7 @@ Partial Public Class VirtualComServer
         Try
             GetConfig = False
             Try
-                For i = 1 To 999                                                                    ' lesen der COMs aus der Registry
+                For i = COM_START To COM_MAX                                                                    ' lesen der COMs aus der Registry
                     ReadCom(i)
                 Next
             Catch
