@@ -243,7 +243,6 @@ Public Class XTAdminXXL
 
         Try
 
-            Lvl1 = TreeView1.GetNodeCount(False)
             For Lvl1 = 0 To TreeView1.GetNodeCount(False) - 1
 
                 For Lvl2 = 0 To TreeView1.Nodes(Lvl1).GetNodeCount(False) - 1
@@ -282,7 +281,6 @@ Public Class XTAdminXXL
 
         Try
 
-            Lvl1 = TreeView1.GetNodeCount(False)
             For Lvl1 = 0 To TreeView1.GetNodeCount(False) - 1
 
                 For Lvl2 = 0 To TreeView1.Nodes(Lvl1).GetNodeCount(False) - 1
@@ -405,13 +403,11 @@ Public Class XTAdminXXL
 
     Private Sub SNMP_CREATE_VIEW_ENTRY(m As SolveTro.AKSNMP.sModel, keyIP As String, orgIP As String)
         Dim tn_model As TreeNode
-        Dim tn_ip As TreeNode
         Dim MyHint As String
 
         Try
 
             tn_model = New TreeNode()
-            tn_ip = New TreeNode()
             If (AKInfo.IsGermany()) Then
                 MyHint = "Weitere Optionen anzeigen: rechte Maustaste" + ControlChars.CrLf + "IP-Adresse in Programmen verwenden: linke Maustaste"
             Else
@@ -911,7 +907,6 @@ Public Class XTAdminXXL
     Private Sub CustomConfiguration()
 
         Try
-            Dim pb As New PictureBox()
             Dim frm As New AKHelp.Logo
 
             frm.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
@@ -954,7 +949,6 @@ Public Class XTAdminXXL
 
         Try
             Dim MyVCOMService As ServiceController
-            MyVCOMService = New ServiceController()
             MyVCOMService = New ServiceController("VirtualComService")
             ' BUTTON_VCOM starts hidden. It is shown only if this check passes, and any exception
             ' leaves it hidden.

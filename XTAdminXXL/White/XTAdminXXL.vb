@@ -275,8 +275,6 @@ Public Class XTAdminXXL
 
         Try
 
-            MyChildTreeNodeCount = Me.TreeView1.GetNodeCount(False)
-
             For MyChildTreeNodeCount = 0 To Me.TreeView1.GetNodeCount(False) - 1
                 For MyParentTreeNodeCount = 0 To Me.TreeView1.Nodes(MyChildTreeNodeCount).GetNodeCount(False) - 1
                     For MyParentTreeParentNodeCount = 0 To Me.TreeView1.Nodes(MyChildTreeNodeCount).Nodes(MyParentTreeNodeCount).GetNodeCount(False) - 1
@@ -316,8 +314,6 @@ Public Class XTAdminXXL
         Dim MyParentTreeParentNodeCount As Integer
 
         Try
-
-            MyChildTreeNodeCount = Me.TreeView1.GetNodeCount(False)
 
             For MyChildTreeNodeCount = 0 To Me.TreeView1.GetNodeCount(False) - 1
                 For MyParentTreeNodeCount = 0 To Me.TreeView1.Nodes(MyChildTreeNodeCount).GetNodeCount(False) - 1
@@ -457,14 +453,12 @@ Public Class XTAdminXXL
     ''' </summary>
     Private Sub SNMP_CREATE_VIEW_ENTRY(ByVal m As AKSNMP.sModel, ByVal keyIP As String, ByVal orgIP As String)
 
-        Dim prt As TreeNode
         Dim td As TreeNode
         Dim exp As String
 
         Try
 
             td = New TreeNode
-            prt = New TreeNode
 
             If AKInfo.IsGermany Then
                 exp = "Weitere Optionen anzeigen: rechte Maustaste" & vbNewLine & "IP-Adresse in Programmen verwenden: linke Maustaste"
@@ -1010,8 +1004,7 @@ Public Class XTAdminXXL
 
         ' BUTTON_VCOM stays hidden, as set in the designer, when this service lookup throws.
         Try
-            Dim TestService As New ServiceProcess.ServiceController()
-            TestService = New ServiceProcess.ServiceController("VirtualComService")
+            Dim TestService As New ServiceProcess.ServiceController("VirtualComService")
             If TestService.ServiceName <> "" Then
                 Me.BUTTON_VCOM.Image = Me.ImageList24.Images("VCOM")
                 Me.BUTTON_VCOM.Visible = True

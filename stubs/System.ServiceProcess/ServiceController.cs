@@ -16,11 +16,6 @@ namespace System.ServiceProcess
 
     public class ServiceController : System.ComponentModel.Component
     {
-        public ServiceController()
-        {
-            ServiceName = "";
-        }
-
         public ServiceController(string name)
         {
             ServiceName = name;
