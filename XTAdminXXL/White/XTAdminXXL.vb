@@ -269,23 +269,23 @@ Public Class XTAdminXXL
     ''' </summary>
     Private Sub AddTreeNode(ByVal MyControl As Control, ByVal key As String, ByVal tn() As TreeNode)
 
-        Dim MyChildTreeNodeCount As Integer
-        Dim MyParentTreeNodeCount As Integer
-        Dim MyParentTreeParentNodeCount As Integer
+        Dim Lvl1 As Integer
+        Dim Lvl2 As Integer
+        Dim Lvl3 As Integer
 
         Try
 
-            For MyChildTreeNodeCount = 0 To Me.TreeView1.GetNodeCount(False) - 1
-                For MyParentTreeNodeCount = 0 To Me.TreeView1.Nodes(MyChildTreeNodeCount).GetNodeCount(False) - 1
-                    For MyParentTreeParentNodeCount = 0 To Me.TreeView1.Nodes(MyChildTreeNodeCount).Nodes(MyParentTreeNodeCount).GetNodeCount(False) - 1
+            For Lvl1 = 0 To Me.TreeView1.GetNodeCount(False) - 1
+                For Lvl2 = 0 To Me.TreeView1.Nodes(Lvl1).GetNodeCount(False) - 1
+                    For Lvl3 = 0 To Me.TreeView1.Nodes(Lvl1).Nodes(Lvl2).GetNodeCount(False) - 1
 
-                        If Me.TreeView1.Nodes(MyChildTreeNodeCount).Nodes(MyParentTreeNodeCount).Nodes(MyParentTreeParentNodeCount).Name = key Then
+                        If Me.TreeView1.Nodes(Lvl1).Nodes(Lvl2).Nodes(Lvl3).Name = key Then
 
-                            If Me.TreeView1.Nodes(MyChildTreeNodeCount).Nodes(MyParentTreeNodeCount).Nodes(MyParentTreeParentNodeCount).GetNodeCount(True) = 0 Then
+                            If Me.TreeView1.Nodes(Lvl1).Nodes(Lvl2).Nodes(Lvl3).GetNodeCount(True) = 0 Then
 
                                 If tn.Count > 0 Then
                                     Me.TreeView1.BeginUpdate()
-                                    Me.TreeView1.Nodes(MyChildTreeNodeCount).Nodes(MyParentTreeNodeCount).Nodes(MyParentTreeParentNodeCount).Nodes.AddRange(tn)
+                                    Me.TreeView1.Nodes(Lvl1).Nodes(Lvl2).Nodes(Lvl3).Nodes.AddRange(tn)
                                 End If
 
                             End If
@@ -309,20 +309,20 @@ Public Class XTAdminXXL
     ''' </summary>
     Private Sub DelTreeNode(ByVal MyControl As Control, ByVal key As String)
 
-        Dim MyChildTreeNodeCount As Integer
-        Dim MyParentTreeNodeCount As Integer
-        Dim MyParentTreeParentNodeCount As Integer
+        Dim Lvl1 As Integer
+        Dim Lvl2 As Integer
+        Dim Lvl3 As Integer
 
         Try
 
-            For MyChildTreeNodeCount = 0 To Me.TreeView1.GetNodeCount(False) - 1
-                For MyParentTreeNodeCount = 0 To Me.TreeView1.Nodes(MyChildTreeNodeCount).GetNodeCount(False) - 1
-                    For MyParentTreeParentNodeCount = 0 To Me.TreeView1.Nodes(MyChildTreeNodeCount).Nodes(MyParentTreeNodeCount).GetNodeCount(False) - 1
+            For Lvl1 = 0 To Me.TreeView1.GetNodeCount(False) - 1
+                For Lvl2 = 0 To Me.TreeView1.Nodes(Lvl1).GetNodeCount(False) - 1
+                    For Lvl3 = 0 To Me.TreeView1.Nodes(Lvl1).Nodes(Lvl2).GetNodeCount(False) - 1
 
-                        If Me.TreeView1.Nodes(MyChildTreeNodeCount).Nodes(MyParentTreeNodeCount).Nodes(MyParentTreeParentNodeCount).Name = key Then
+                        If Me.TreeView1.Nodes(Lvl1).Nodes(Lvl2).Nodes(Lvl3).Name = key Then
 
                             Me.TreeView1.BeginUpdate()
-                            Me.TreeView1.Nodes(MyChildTreeNodeCount).Nodes(MyParentTreeNodeCount).Nodes(MyParentTreeParentNodeCount).Remove()
+                            Me.TreeView1.Nodes(Lvl1).Nodes(Lvl2).Nodes(Lvl3).Remove()
 
                         End If
 
@@ -349,17 +349,17 @@ Public Class XTAdminXXL
     ''' <summary>
     ''' Right and left clicks both record ClickedIP and ClickedPort, which the context menus then
     ''' use. A left click also feeds the device into the active MDI child, keyed by its Tag. With no
-    ''' children open, Reload stays "" and matches no window. Adapter nodes have no Tag, so
+    ''' children open, ListProgram stays "" and matches no window. Adapter nodes have no Tag, so
     ''' StartsWith throws and the click is ignored.
     ''' </summary>
     Private Sub TreeView1_NodeMouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.TreeNodeMouseClickEventArgs) Handles TreeView1.NodeMouseClick
 
-        Dim Reload As String = ""
+        Dim ListProgram As String = ""
 
         Try
 
             If Me.MdiChildren.Count <> 0 Then
-                Reload = CStr(Me.ActiveMdiChild.Tag)
+                ListProgram = CStr(Me.ActiveMdiChild.Tag)
             End If
 
             If e.Node.Tag.StartsWith("IP") = True Then
@@ -368,7 +368,7 @@ Public Class XTAdminXXL
                 ClickedPort = ""
 
                 If e.Button = Windows.Forms.MouseButtons.Left Then
-                    FuntionClick(False, ClickedIP, Reload)
+                    FuntionClick(False, ClickedIP, ListProgram)
                 End If
 
             ElseIf e.Node.Tag.StartsWith("PORT") = True Then
@@ -379,7 +379,7 @@ Public Class XTAdminXXL
                 ClickedPort = e.Node.Text
 
                 If e.Button = Windows.Forms.MouseButtons.Left Then
-                    FuntionClick(False, ClickedIP, Reload)
+                    FuntionClick(False, ClickedIP, ListProgram)
                 End If
 
             End If
@@ -402,14 +402,14 @@ Public Class XTAdminXXL
 
         Try
 
-            Dim IP As String = "(" & n.Index & ") " & n.IPV
+            Dim IPV As String = "(" & n.Index & ") " & n.IPV
             Dim td As New TreeNode
 
             td.Nodes.Add(Host, Host, "SYSTEM")
             td.Nodes.Item(Host).Nodes.Add(n.Desc, n.Desc, "NIC")
-            td.Nodes.Item(Host).Nodes.Item(n.Desc).Nodes.Add(IP, IP, "IP")
-            td.Nodes.Item(Host).Nodes.Item(n.Desc).Nodes.Item(IP).Nodes.Add(n.IP, n.IP, "IP")
-            td.Nodes.Item(Host).Nodes.Item(n.Desc).Nodes.Item(IP).Nodes.Add(n.SN, n.SN, "IP")
+            td.Nodes.Item(Host).Nodes.Item(n.Desc).Nodes.Add(IPV, IPV, "IP")
+            td.Nodes.Item(Host).Nodes.Item(n.Desc).Nodes.Item(IPV).Nodes.Add(n.IP, n.IP, "IP")
+            td.Nodes.Item(Host).Nodes.Item(n.Desc).Nodes.Item(IPV).Nodes.Add(n.SN, n.SN, "IP")
 
             If n.IPV = "IPV4" Then
                 If MyIPV4Address = "" Then
@@ -421,13 +421,13 @@ Public Class XTAdminXXL
             End If
 
             If n.IPV = "IPV6" And n.IsIPv6LinkLocal Then
-                td.Nodes.Item(Host).Nodes.Item(n.Desc).Nodes.Item(IP).Nodes.Add("LinkLocal", "LinkLocal", "IP")
+                td.Nodes.Item(Host).Nodes.Item(n.Desc).Nodes.Item(IPV).Nodes.Add("LinkLocal", "LinkLocal", "IP")
             End If
             If n.IPV = "IPV6" And n.IsIPv6SiteLocal Then
-                td.Nodes.Item(Host).Nodes.Item(n.Desc).Nodes.Item(IP).Nodes.Add("SiteLocal", "SiteLocal", "IP")
+                td.Nodes.Item(Host).Nodes.Item(n.Desc).Nodes.Item(IPV).Nodes.Add("SiteLocal", "SiteLocal", "IP")
             End If
             If n.IPV = "IPV6" And n.IsIPv6Multicast Then
-                td.Nodes.Item(Host).Nodes.Item(n.Desc).Nodes.Item(IP).Nodes.Add("Multicast", "Multicast", "IP")
+                td.Nodes.Item(Host).Nodes.Item(n.Desc).Nodes.Item(IPV).Nodes.Add("Multicast", "Multicast", "IP")
             End If
 
             ' The event may be raised off the UI thread, so the tree is updated through Invoke.
@@ -454,16 +454,16 @@ Public Class XTAdminXXL
     Private Sub SNMP_CREATE_VIEW_ENTRY(ByVal m As AKSNMP.sModel, ByVal keyIP As String, ByVal orgIP As String)
 
         Dim td As TreeNode
-        Dim exp As String
+        Dim MyHint As String
 
         Try
 
             td = New TreeNode
 
             If AKInfo.IsGermany Then
-                exp = "Weitere Optionen anzeigen: rechte Maustaste" & vbNewLine & "IP-Adresse in Programmen verwenden: linke Maustaste"
+                MyHint = "Weitere Optionen anzeigen: rechte Maustaste" & vbNewLine & "IP-Adresse in Programmen verwenden: linke Maustaste"
             Else
-                exp = "More options,click right button." & vbNewLine & "To use this IP-Address in programs, click left button"
+                MyHint = "More options,click right button." & vbNewLine & "To use this IP-Address in programs, click left button"
             End If
 
             td.Nodes.Add(m.Model, m.Model, m.ModelIcon)
@@ -473,7 +473,7 @@ Public Class XTAdminXXL
             td.Nodes.Item(m.Model).Nodes.Item(m.Host).Nodes.Add(keyIP, orgIP, m.DeviceIcon)
             td.Nodes.Item(m.Model).Nodes.Item(m.Host).Nodes.Item(0).Tag = "IP"
             td.Nodes.Item(m.Model).Nodes.Item(m.Host).Nodes.Item(0).ContextMenuStrip = Me.ContextMenuStrip1
-            td.Nodes.Item(m.Model).Nodes.Item(m.Host).Nodes.Item(0).ToolTipText = exp
+            td.Nodes.Item(m.Model).Nodes.Item(m.Host).Nodes.Item(0).ToolTipText = MyHint
 
             If TreeView1.InvokeRequired Then
                 TreeView1.Invoke(New TreeViewDelegate(AddressOf AddTreeView), TreeView1, td)
@@ -495,16 +495,16 @@ Public Class XTAdminXXL
         Dim n As Integer
         Dim prt As TreeNode
         Dim td() As TreeNode
-        Dim exp As String
+        Dim MyHint As String
 
         Try
 
             prt = New TreeNode
 
             If AKInfo.IsGermany Then
-                exp = "Diesen Port in XTConnect und VirtualCom verwenden: linke Maustaste"
+                MyHint = "Diesen Port in XTConnect und VirtualCom verwenden: linke Maustaste"
             Else
-                exp = "To use this port in XTConnect und VirtualCom, click left button"
+                MyHint = "To use this port in XTConnect und VirtualCom, click left button"
             End If
             ReDim td(m.NPorts.Length - 1)
 
@@ -512,7 +512,7 @@ Public Class XTAdminXXL
                 For n = 1 To m.NPorts.Length
                     prt.Nodes.Add("Port" & n, m.NPorts(n - 1), "COM")
                     prt.Nodes(n - 1).Tag = "PORT"
-                    prt.Nodes(n - 1).ToolTipText = exp
+                    prt.Nodes(n - 1).ToolTipText = MyHint
                     prt.Nodes(n - 1).ContextMenuStrip = Me.ContextMenuStrip2
                 Next
                 prt.Nodes.CopyTo(td, 0)
@@ -535,14 +535,14 @@ Public Class XTAdminXXL
     ''' </summary>
     Private Sub SNMP_Query_DataArrival(ByVal m As AKSNMP.sModel, ByVal IP As String)
 
-        Dim myIP As String = IP
+        Dim OrgIP As String = IP
 
         ' Drops the IPv6 zone index so that the same device always has one key. For example,
         ' "fe80::1%12" is stored as "fe80::1". The original string is still passed on as the node
         ' text.
         If IP.Contains("%") Then
-            Dim finalIP As String() = IP.Split("%"c)
-            IP = Trim(finalIP(0))
+            Dim words As String() = IP.Split("%"c)
+            IP = Trim(words(0))
             m.IP = IP
         End If
 
@@ -552,7 +552,7 @@ Public Class XTAdminXXL
 
         m.Reachable = True
         ProductTable.Add(IP, m)
-        SNMP_CREATE_VIEW_ENTRY(m, IP, myIP)
+        SNMP_CREATE_VIEW_ENTRY(m, IP, OrgIP)
         SNMP_CREATE_NODE_ENTRY(m, IP)
 
     End Sub
@@ -565,17 +565,17 @@ Public Class XTAdminXXL
     ''' </summary>
     Private Sub SNMP_POLL_DataArrival(ByVal m As AKSNMP.sModel, ByVal IP As String) Handles SNMP_POLL.onDataArrival
 
-        Dim myIP As String
-        Dim finalIP() As String
+        Dim OrgIP As String
+        Dim words() As String
 
         Try
 
-            myIP = IP
+            OrgIP = IP
 
             If IP.Contains("%") Then
 
-                finalIP = IP.Split("%"c)
-                IP = Trim(finalIP(0))
+                words = IP.Split("%"c)
+                IP = Trim(words(0))
                 m.IP = IP
 
             End If
@@ -585,7 +585,7 @@ Public Class XTAdminXXL
             End If
 
             ProductTable.Add(IP, m)
-            SNMP_CREATE_VIEW_ENTRY(m, IP, myIP)
+            SNMP_CREATE_VIEW_ENTRY(m, IP, OrgIP)
 
             ' A colon in the address selects the IPv6 query; otherwise the IPv4 query is used.
             If IP.Contains(":") Then
@@ -610,16 +610,16 @@ Public Class XTAdminXXL
     ''' </summary>
     Private Sub SNMP_DIRECT_DataArrival(ByVal m As AKSNMP.sModel, ByVal IP As String) Handles SNMP_DIRECT.onDataArrival
 
-        Dim myIP As String
-        Dim finalIP() As String
+        Dim OrgIP As String
+        Dim words() As String
 
         Try
 
-            myIP = IP
+            OrgIP = IP
 
             If IP.Contains("%") Then
-                finalIP = IP.Split("%"c)
-                IP = Trim(finalIP(0))
+                words = IP.Split("%"c)
+                IP = Trim(words(0))
                 m.IP = IP
             End If
 
@@ -627,7 +627,7 @@ Public Class XTAdminXXL
 
                 m.Reachable = True
                 ProductTable.Add(IP, m)
-                SNMP_CREATE_VIEW_ENTRY(m, IP, myIP)
+                SNMP_CREATE_VIEW_ENTRY(m, IP, OrgIP)
                 SNMP_CREATE_NODE_ENTRY(m, IP)
 
             Else
@@ -974,9 +974,9 @@ Public Class XTAdminXXL
     ''' </summary>
     Private Sub CustomConfiguration()
 
-        For Each m As Control In Me.Controls
-            If TypeOf (m) Is MdiClient Then
-                m.BackColor = Me.BackColor
+        For Each ctrl As Control In Me.Controls
+            If TypeOf (ctrl) Is MdiClient Then
+                ctrl.BackColor = Me.BackColor
             End If
         Next
 
