@@ -5,10 +5,10 @@ Imports SolveTro
 ''' </summary>
 Public Class XTBrowser
 
-    Public Event onFromClosed()
+    Public Event onFormClosed()
 
     Private Sub XTBrowser_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        RaiseEvent onFromClosed()
+        RaiseEvent onFormClosed()
     End Sub
 
     Public Sub ChangeValue(ByVal m As AKSNMP.sModel)

@@ -8,7 +8,7 @@ Imports System.Threading
 ''' </summary>
 Public Class XTConnect
 
-    Public Event onFromClosed()
+    Public Event onFormClosed()
 
     Protected CloseText As String = "Dis&connect"
     Private OpenText As String
@@ -23,7 +23,7 @@ Public Class XTConnect
 
     Private Sub XTConnect_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         CloseLink()
-        RaiseEvent onFromClosed()
+        RaiseEvent onFormClosed()
     End Sub
 
     Private Sub ButtonConnect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonConnect.Click

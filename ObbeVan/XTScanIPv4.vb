@@ -12,7 +12,7 @@ Public Class XTScanIPv4
     Public Delegate Sub MyCallback(ByVal m As AKSNMP.sModel, ByVal IP As String)
     Public onDataArrival As MyCallback
     Public MyIPV4Address As String = ""
-    Public Event onFromClosed()
+    Public Event onFormClosed()
 
     Private WithEvents SNMP As New AKSNMP()
     Private Scanned As Long
@@ -29,7 +29,7 @@ Public Class XTScanIPv4
 
     Private Sub XTScanIPv4_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         SNMP.Close()
-        RaiseEvent onFromClosed()
+        RaiseEvent onFormClosed()
     End Sub
 
     Private Sub ButtonScan_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonScan.Click

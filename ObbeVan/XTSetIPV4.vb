@@ -8,7 +8,7 @@ Public Class XTSetIPV4
 
     Public MyIPV4Address As String = ""
     Public Event onDeleteEntry(ByVal Key As String)
-    Public Event onFromClosed()
+    Public Event onFormClosed()
 
     Private Const SETIP_PORT As Integer = 1001
     Private Device As AKSNMP.sModel
@@ -19,7 +19,7 @@ Public Class XTSetIPV4
     End Sub
 
     Private Sub XTSetIPV4_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        RaiseEvent onFromClosed()
+        RaiseEvent onFormClosed()
     End Sub
 
     Public Sub ChangeValue(ByVal m As AKSNMP.sModel)

@@ -14,7 +14,7 @@ Public Class XTUpdate
     Public onDataArrival As MyCallback
     Public Event onDeleteEntry(ByVal Key As String)
     Public Event onGetEntry(ByVal Key As String, ByRef m As AKSNMP.sModel)
-    Public Event onFromClosed()
+    Public Event onFormClosed()
 
     Private Const TFTP_PORT As Integer = 69
     Private Const TFTP_BLOCK As Integer = 512
@@ -29,7 +29,7 @@ Public Class XTUpdate
 
     Private Sub XTUpdate_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
         SNMP.Close()
-        RaiseEvent onFromClosed()
+        RaiseEvent onFormClosed()
     End Sub
 
     Public Sub ChangeValue(ByVal m As AKSNMP.sModel)

@@ -388,8 +388,8 @@ Public Class AKSNMP
         RaiseEvent onDisconnect()
     End Sub
 
-    Private Sub SNMPSock_ErrorV4(ByVal Decription As String) Handles SNMPSockV4.onError
-        RaiseEvent onError(Decription)
+    Private Sub SNMPSock_ErrorV4(ByVal Description As String) Handles SNMPSockV4.onError
+        RaiseEvent onError(Description)
     End Sub
 
     Private Sub SNMPSock_DataArrivalV4(ByVal Data() As Byte, ByVal Count As Integer, ByVal IP As String) Handles SNMPSockV4.onDataArrival
@@ -415,8 +415,8 @@ Public Class AKSNMP
         RaiseEvent onDisconnect()
     End Sub
 
-    Private Sub SNMPSock_ErrorV6(ByVal Decription As String) Handles SNMPSockV6.onError
-        RaiseEvent onError(Decription)
+    Private Sub SNMPSock_ErrorV6(ByVal Description As String) Handles SNMPSockV6.onError
+        RaiseEvent onError(Description)
     End Sub
 
     Private Sub SNMPSock_DataArrivalV6(ByVal Data() As Byte, ByVal Count As Integer, ByVal IP As String) Handles SNMPSockV6.onDataArrival

@@ -10,7 +10,7 @@ Imports SolveTro
 ''' </summary>
 Public Class XTVCom
 
-    Public Event onFromClosed()
+    Public Event onFormClosed()
 
     Private Const NO_SERVER As String = "VirtualComServer does not answer: "
     Private Server As RemoteServerClass
@@ -28,7 +28,7 @@ Public Class XTVCom
     End Sub
 
     Private Sub XTVCom_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
-        RaiseEvent onFromClosed()
+        RaiseEvent onFormClosed()
     End Sub
 
     Private Sub ShowPorts()

@@ -97,44 +97,44 @@ Public Class XTAdminXXL
 
     Private Sub BUTTON_BROWSER_Click(sender As System.Object, e As System.EventArgs) Handles BUTTON_BROWSER.Click
 
-        FuntionClick(True, "", "BROWSER")
+        FunctionClick(True, "", "BROWSER")
 
     End Sub
     Private Sub BUTTON_TELNET_Click(sender As System.Object, e As System.EventArgs) Handles BUTTON_TELNET.Click
 
-        FuntionClick(True, "", "TELNET")
+        FunctionClick(True, "", "TELNET")
 
     End Sub
     Private Sub BUTTON_UPDATE_Click(sender As System.Object, e As System.EventArgs) Handles BUTTON_UPDATE.Click
 
-        FuntionClick(True, "", "UPDATE")
+        FunctionClick(True, "", "UPDATE")
 
     End Sub
 
     Private Sub BUTTON_SETIP_Click(sender As System.Object, e As System.EventArgs) Handles BUTTON_SETIP.Click
 
-        FuntionClick(True, "", "SETIP")
+        FunctionClick(True, "", "SETIP")
 
     End Sub
     Private Sub BUTTON_ABOUT_Click(sender As System.Object, e As System.EventArgs) Handles BUTTON_ABOUT.Click
 
-        FuntionClick(True, "", "ABOUT")
+        FunctionClick(True, "", "ABOUT")
 
     End Sub
 
     Private Sub BUTTON_CONNECT_Click(sender As System.Object, e As System.EventArgs) Handles BUTTON_CONNECT.Click
 
-        FuntionClick(False, "", "CONNECT")
+        FunctionClick(False, "", "CONNECT")
 
     End Sub
     Private Sub BUTTON_SERIAL_Click(sender As System.Object, e As System.EventArgs) Handles BUTTON_SERIAL.Click
 
-        FuntionClick(False, "", "SERIAL")
+        FunctionClick(False, "", "SERIAL")
 
     End Sub
     Private Sub BUTTON_VCOM_Click(sender As System.Object, e As System.EventArgs) Handles BUTTON_VCOM.Click
 
-        FuntionClick(False, "", "VCOM")
+        FunctionClick(False, "", "VCOM")
 
     End Sub
 
@@ -162,7 +162,7 @@ Public Class XTAdminXXL
     End Sub
 
     Private Sub BUTTON_SCAN_Click(sender As System.Object, e As System.EventArgs) Handles BUTTON_SCAN.Click
-        FuntionClick(True, "", "SCAN")
+        FunctionClick(True, "", "SCAN")
 
     End Sub
 
@@ -170,7 +170,7 @@ Public Class XTAdminXXL
         Try
 
             ' Menu item Tags name the tool, and Reload True closes all open children first.
-            FuntionClick(True, ClickedIP, UCase(e.ClickedItem.Tag))
+            FunctionClick(True, ClickedIP, UCase(e.ClickedItem.Tag))
 
 
         Catch xx As Exception
@@ -185,7 +185,7 @@ Public Class XTAdminXXL
     Private Sub ContextMenuStrip2_ItemClicked(sender As System.Object, e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ContextMenuStrip2.ItemClicked
         Try
 
-            FuntionClick(True, ClickedIP, UCase(e.ClickedItem.Tag))
+            FunctionClick(True, ClickedIP, UCase(e.ClickedItem.Tag))
 
 
         Catch xx As Exception
@@ -329,7 +329,7 @@ Public Class XTAdminXXL
                 ClickedIP = e.Node.Name
                 ClickedPort = ""
                 If e.Button = Windows.Forms.MouseButtons.Left Then
-                    FuntionClick(False, ClickedIP, ListProgram)
+                    FunctionClick(False, ClickedIP, ListProgram)
                 End If
             ElseIf e.Node.Tag.StartsWith("PORT") = True Then
                 ' A port node's parent is the device node, whose Name is the IP key. ClickedPort
@@ -337,7 +337,7 @@ Public Class XTAdminXXL
                 ClickedIP = e.Node.Parent.Name
                 ClickedPort = e.Node.Text
                 If e.Button = Windows.Forms.MouseButtons.Left Then
-                    FuntionClick(False, ClickedIP, ListProgram)
+                    FunctionClick(False, ClickedIP, ListProgram)
                 End If
             End If
 
@@ -605,7 +605,7 @@ Public Class XTAdminXXL
     ''' Reload True closes every child and opens a fresh Prg window. Reload False reuses an open
     ''' window whose Tag is Prg.
     ''' </summary>
-    Private Sub FuntionClick(Reload As Boolean, IP As String, Prg As String)
+    Private Sub FunctionClick(Reload As Boolean, IP As String, Prg As String)
         Dim Form As Form
         Dim Model As SolveTro.AKSNMP.sModel
 
@@ -894,9 +894,9 @@ Public Class XTAdminXXL
             End If
         Next
     End Sub
-    Public Sub MID_Closed() Handles XTBrowser.onFromClosed, XTUpdate.onFromClosed, _
-        XTVCom.onFromClosed, XTTelnet.onFromClosed, XTScanIPv4.onFromClosed, _
-        XTSetIPv4.onFromClosed, XTConnect.onFromClosed, XTSerial.onFromClosed
+    Public Sub MDI_Closed() Handles XTBrowser.onFormClosed, XTUpdate.onFormClosed, _
+        XTVCom.onFormClosed, XTTelnet.onFormClosed, XTScanIPv4.onFormClosed, _
+        XTSetIPv4.onFormClosed, XTConnect.onFormClosed, XTSerial.onFormClosed
 
 
         If MdiChildren.Count <= 2 Then

@@ -118,35 +118,35 @@ Public Class XTAdminXXL
     End Sub
 
     Private Sub BUTTON_BROWSER_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BUTTON_BROWSER.Click
-        FuntionClick(True, "", "BROWSER")
+        FunctionClick(True, "", "BROWSER")
     End Sub
 
     Private Sub BUTTON_TELNET_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BUTTON_TELNET.Click
-        FuntionClick(True, "", "TELNET")
+        FunctionClick(True, "", "TELNET")
     End Sub
 
     Private Sub BUTTON_UPDATE_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BUTTON_UPDATE.Click
-        FuntionClick(True, "", "UPDATE")
+        FunctionClick(True, "", "UPDATE")
     End Sub
 
     Private Sub BUTTON_SETIP_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BUTTON_SETIP.Click
-        FuntionClick(True, "", "SETIP")
+        FunctionClick(True, "", "SETIP")
     End Sub
 
     Private Sub BUTTON_ABOUT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BUTTON_ABOUT.Click
-        FuntionClick(True, "", "ABOUT")
+        FunctionClick(True, "", "ABOUT")
     End Sub
 
     Private Sub BUTTON_CONNECT_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BUTTON_CONNECT.Click
-        FuntionClick(False, "", "CONNECT")
+        FunctionClick(False, "", "CONNECT")
     End Sub
 
     Private Sub BUTTON_SERIAL_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BUTTON_SERIAL.Click
-        FuntionClick(False, "", "SERIAL")
+        FunctionClick(False, "", "SERIAL")
     End Sub
 
     Private Sub BUTTON_VCOM_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BUTTON_VCOM.Click
-        FuntionClick(False, "", "VCOM")
+        FunctionClick(False, "", "VCOM")
     End Sub
 
 
@@ -182,7 +182,7 @@ Public Class XTAdminXXL
     End Sub
 
     Private Sub BUTTON_SCAN_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BUTTON_SCAN.Click
-        FuntionClick(True, "", "SCAN")
+        FunctionClick(True, "", "SCAN")
     End Sub
 
     Private Sub ContextMenuStrip1_ItemClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles ContextMenuStrip1.ItemClicked
@@ -191,7 +191,7 @@ Public Class XTAdminXXL
 
             ' The menu item's Tag selects the window, and Reload True closes all open children
             ' first.
-            FuntionClick(True, ClickedIP, UCase(e.ClickedItem.Tag))
+            FunctionClick(True, ClickedIP, UCase(e.ClickedItem.Tag))
 
         Catch ex As Exception
         End Try
@@ -206,7 +206,7 @@ Public Class XTAdminXXL
 
         Try
 
-            FuntionClick(True, ClickedIP, UCase(e.ClickedItem.Tag))
+            FunctionClick(True, ClickedIP, UCase(e.ClickedItem.Tag))
 
         Catch ex As Exception
         End Try
@@ -368,7 +368,7 @@ Public Class XTAdminXXL
                 ClickedPort = ""
 
                 If e.Button = Windows.Forms.MouseButtons.Left Then
-                    FuntionClick(False, ClickedIP, ListProgram)
+                    FunctionClick(False, ClickedIP, ListProgram)
                 End If
 
             ElseIf e.Node.Tag.StartsWith("PORT") = True Then
@@ -379,7 +379,7 @@ Public Class XTAdminXXL
                 ClickedPort = e.Node.Text
 
                 If e.Button = Windows.Forms.MouseButtons.Left Then
-                    FuntionClick(False, ClickedIP, ListProgram)
+                    FunctionClick(False, ClickedIP, ListProgram)
                 End If
 
             End If
@@ -669,7 +669,7 @@ Public Class XTAdminXXL
     ''' VCOM and opens a new one. Children listed before a matching one have already been closed by
     ''' the time it is found.
     ''' </summary>
-    Private Sub FuntionClick(ByVal Reload As Boolean, ByVal IP As String, ByVal Prg As String)
+    Private Sub FunctionClick(ByVal Reload As Boolean, ByVal IP As String, ByVal Prg As String)
 
         Try
 
@@ -962,7 +962,7 @@ Public Class XTAdminXXL
         End While
     End Sub
 
-    Public Sub MID_Closed() Handles XTUpdate.onFromClosed, XTSetIPv4.onFromClosed, XTBrowser.onFromClosed, XTTelnet.onFromClosed, XTConnect.onFromClosed, XTSerial.onFromClosed, XTVCom.onFromClosed, XTScanIPv4.onFromClosed
+    Public Sub MDI_Closed() Handles XTUpdate.onFormClosed, XTSetIPv4.onFormClosed, XTBrowser.onFormClosed, XTTelnet.onFormClosed, XTConnect.onFormClosed, XTSerial.onFormClosed, XTVCom.onFormClosed, XTScanIPv4.onFormClosed
         If Me.MdiChildren.Count <= 2 Then
             Me.BUTTON_PLACE.Image = Me.ImageList24.Images("PLACE1")
         End If
