@@ -78,13 +78,13 @@ Public Class AKNIC
    GetAdapterInfo()
    For i = 0 To IP.Length - 1
     Nic.Index = i
-    Dim s2 As String = IP(i).ToString
+    Dim IPText As String = IP(i).ToString
     ' IPv6 addresses can carry a zone suffix such as "%12". Stripping it lets the text match the
     ' addresses WMI lists.
-    If s2.Contains("%") Then
-     s2 = s2.Remove(s2.IndexOf("%"))
+    If IPText.Contains("%") Then
+     IPText = IPText.Remove(IPText.IndexOf("%"))
     End If
-    Nic.IP = s2
+    Nic.IP = IPText
     If IP(i).AddressFamily = AddressFamily.InterNetworkV6 Then
      Nic.IPV = "IPV6"
     Else
@@ -96,7 +96,7 @@ Public Class AKNIC
     For a As Integer = 0 To Adapter.Length - 1
      If Adapter(a).MAC IsNot Nothing And Adapter(a).IP IsNot Nothing Then
       For t As Integer = 0 To Adapter(a).IP.Length - 1
-       If Adapter(a).IP(t) = s2 Then
+       If Adapter(a).IP(t) = IPText Then
         Nic.MAC = Adapter(a).MAC
         ' Takes the subnet mask at the same index as the matching address; none when the list is
         ' missing or shorter.

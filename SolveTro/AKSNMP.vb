@@ -103,53 +103,53 @@ Public Class AKSNMP
     Private Function ModelDecode(ByVal Data As String, ByVal IP As String, ByRef s As sModel, ByVal socket As AKUDP) As Boolean
         ' Returns True only when every step finishes. Any exception returns False with s possibly
         ' half filled, and no event is raised for that reply.
-        Dim Desc As String = ""
+        Dim Marker As String = ""
         Dim pos As Integer = 0
         Dim N As Integer = 0
         Dim ret As Boolean = False
 
         Try
             'Decodifica ed estrae la stringa associata alla descrizione ed al dispositivo
-            Desc = socket.BytesToString(SNMP_Reply_Binding1)
+            Marker = socket.BytesToString(SNMP_Reply_Binding1)
             ' InStr is 1-based and returns 0 when the marker bytes are absent. The search is
             ' binary, so the marker must match exactly.
-            pos = InStr(Data, Desc, CompareMethod.Binary)
+            pos = InStr(Data, Marker, CompareMethod.Binary)
             If pos > 0 Then
                 ' The character right after the marker gives the value length N. For example, with
                 ' pos 20 and a 9-character marker, the length is at 29 and the value is characters
                 ' 30 to 29+N. If the marker ends the data, Asc("") throws and the whole decode
                 ' returns False.
-                N = Asc(Mid(Data, pos + Desc.Length, 1))
+                N = Asc(Mid(Data, pos + Marker.Length, 1))
                 ' Only Description is upper-cased. Every Like pattern below is upper-case for this
                 ' reason, while Host, Device and MAC keep their case.
-                s.Description = UCase(Mid(Data, pos + Desc.Length + 1, N))
+                s.Description = UCase(Mid(Data, pos + Marker.Length + 1, N))
             Else
                 s.Description = ""
             End If
 
-            Desc = socket.BytesToString(SNMP_Reply_Binding2)
-            pos = InStr(Data, Desc, CompareMethod.Binary)
+            Marker = socket.BytesToString(SNMP_Reply_Binding2)
+            pos = InStr(Data, Marker, CompareMethod.Binary)
             If pos > 0 Then
-                N = Asc(Mid(Data, pos + Desc.Length, 1))
-                s.Host = Mid(Data, pos + Desc.Length + 1, N)
+                N = Asc(Mid(Data, pos + Marker.Length, 1))
+                s.Host = Mid(Data, pos + Marker.Length + 1, N)
             Else
                 s.Host = ""
             End If
 
-            Desc = socket.BytesToString(SNMP_Reply_Binding3)
-            pos = InStr(Data, Desc, CompareMethod.Binary)
+            Marker = socket.BytesToString(SNMP_Reply_Binding3)
+            pos = InStr(Data, Marker, CompareMethod.Binary)
             If pos > 0 Then
-                N = Asc(Mid(Data, pos + Desc.Length, 1))
-                s.Device = Mid(Data, pos + Desc.Length + 1, N)
+                N = Asc(Mid(Data, pos + Marker.Length, 1))
+                s.Device = Mid(Data, pos + Marker.Length + 1, N)
             Else
                 s.Device = ""
             End If
 
-            Desc = socket.BytesToString(SNMP_Reply_Binding4)
-            pos = InStr(Data, Desc, CompareMethod.Binary)
+            Marker = socket.BytesToString(SNMP_Reply_Binding4)
+            pos = InStr(Data, Marker, CompareMethod.Binary)
             If pos > 0 Then
-                N = Asc(Mid(Data, pos + Desc.Length, 1))
-                s.MAC = Mid(Data, pos + Desc.Length + 1, N)
+                N = Asc(Mid(Data, pos + Marker.Length, 1))
+                s.MAC = Mid(Data, pos + Marker.Length + 1, N)
             Else
                 s.MAC = ""
             End If
@@ -367,14 +367,12 @@ Public Class AKSNMP
     'Inizializzazione del modulo
     Public Sub New()
         'Inizializzazione delle richieste SNMP
-        SNMP_Ping_Request = New Byte(&H56) {48, 85, 2, 1, 0, 4, 6, 112, 117, 98, 108, 105, 99, 160, 72, 2, 4, 16, 16, 16, 16, 2, 1, 0, 2, 1, 0, 48, 58, 48, 12, 6, 8, 43, 6, 1, 2, 1, 1, 1, 0, 5, 0, 48, 12, 6, 8, 43, 6, 1, 2, 1, 1, 6, 0, 5, 0, 48, 12, 6, 8, 43, 6, 1, 2, 1, 1, 5, 0, 5, 0, 48, 14, 6, 10, 43, 6, 1, 2, 1, 2, 2, 1, 6, 1, 5, 0}
-        ' New Byte(n) sets the upper bound, so Byte(8) holds 9 bytes and Byte(&HA) holds 11. The
-        ' initializer must list exactly that many values. ModelDecode searches for each of these
-        ' markers verbatim in the reply.
-        SNMP_Reply_Binding1 = New Byte(8) {&H2B, 6, 1, 2, 1, 1, 1, 0, 4}
-        SNMP_Reply_Binding2 = New Byte(8) {&H2B, 6, 1, 2, 1, 1, 6, 0, 4}
-        SNMP_Reply_Binding3 = New Byte(8) {&H2B, 6, 1, 2, 1, 1, 5, 0, 4}
-        SNMP_Reply_Binding4 = New Byte(&HA) {&H2B, 6, 1, 2, 1, 2, 2, 1, 6, 1, 4}
+        SNMP_Ping_Request = New Byte() {48, 85, 2, 1, 0, 4, 6, 112, 117, 98, 108, 105, 99, 160, 72, 2, 4, 16, 16, 16, 16, 2, 1, 0, 2, 1, 0, 48, 58, 48, 12, 6, 8, 43, 6, 1, 2, 1, 1, 1, 0, 5, 0, 48, 12, 6, 8, 43, 6, 1, 2, 1, 1, 6, 0, 5, 0, 48, 12, 6, 8, 43, 6, 1, 2, 1, 1, 5, 0, 5, 0, 48, 14, 6, 10, 43, 6, 1, 2, 1, 2, 2, 1, 6, 1, 5, 0}
+        ' ModelDecode searches for each of these markers verbatim in the reply.
+        SNMP_Reply_Binding1 = New Byte() {&H2B, 6, 1, 2, 1, 1, 1, 0, 4}
+        SNMP_Reply_Binding2 = New Byte() {&H2B, 6, 1, 2, 1, 1, 6, 0, 4}
+        SNMP_Reply_Binding3 = New Byte() {&H2B, 6, 1, 2, 1, 1, 5, 0, 4}
+        SNMP_Reply_Binding4 = New Byte() {&H2B, 6, 1, 2, 1, 2, 2, 1, 6, 1, 4}
     End Sub
     '------------------------------------------------------------------------------------------------------------------------------------------------------------------------------------
     'Gestione socket SNMP su IPv4 - UDP
@@ -393,14 +391,13 @@ Public Class AKSNMP
     End Sub
 
     Private Sub SNMPSock_DataArrivalV4(ByVal Data() As Byte, ByVal Count As Integer, ByVal IP As String) Handles SNMPSockV4.onDataArrival
-        Dim data1 As String = SNMPSockV4.BytesToString(Data)
         ' M starts as Nothing, so any field ModelDecode does not set reaches onDataArrival as
         ' Nothing.
         Dim M As AKSNMP.sModel = Nothing
 
         ' The event fires only when decoding returns True. A reply that throws during decoding is
         ' dropped without an onError.
-        If ModelDecode(data1, IP, M, SNMPSockV4) Then
+        If ModelDecode(SNMPSockV4.BytesToString(Data), IP, M, SNMPSockV4) Then
             RaiseEvent onDataArrival(M, IP)
         End If
     End Sub
@@ -420,10 +417,9 @@ Public Class AKSNMP
     End Sub
 
     Private Sub SNMPSock_DataArrivalV6(ByVal Data() As Byte, ByVal Count As Integer, ByVal IP As String) Handles SNMPSockV6.onDataArrival
-        Dim data1 As String = SNMPSockV6.BytesToString(Data)
         Dim M As AKSNMP.sModel = Nothing
 
-        If ModelDecode(data1, IP, M, SNMPSockV6) Then
+        If ModelDecode(SNMPSockV6.BytesToString(Data), IP, M, SNMPSockV6) Then
             RaiseEvent onDataArrival(M, IP)
         End If
     End Sub
