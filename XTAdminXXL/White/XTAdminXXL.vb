@@ -359,7 +359,7 @@ Public Class XTAdminXXL
         Try
 
             If Me.MdiChildren.Count <> 0 Then
-                ListProgram = CStr(Me.ActiveMdiChild.Tag)
+                ListProgram = Me.ActiveMdiChild.Tag
             End If
 
             If e.Node.Tag.StartsWith("IP") = True Then
